@@ -1,0 +1,10 @@
+Imports System.Windows
+Namespace Video
+Partial Class Application
+    Inherits System.Windows.Application
+
+    ' Application-level events, such as Startup, Exit, and DispatcherUnhandledException
+    ' can be handled in this file.
+
+End Class
+End Namespace
