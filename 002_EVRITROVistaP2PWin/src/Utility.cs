@@ -21,7 +21,18 @@ namespace EVRITRO.VistaP2P.Win
             }
         }
 
+        private delegate void SetControlEnabledStateHandler(Control c, bool isEnabled);
 
-
+        public static void SetControlEnabledState(Control c, bool isEnabled)
+        {
+            if (c.InvokeRequired)
+            {
+                c.Invoke(new SetControlEnabledStateHandler(SetControlEnabledState), new object[] { c, isEnabled });
+            }
+            else
+            {
+                c.Enabled = isEnabled;
+            }
+        }
     }
 }

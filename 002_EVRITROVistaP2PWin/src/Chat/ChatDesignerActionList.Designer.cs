@@ -147,7 +147,8 @@ public class ChatDesignerActionList :
     private static string GetDescription(object source, string propertyName)
     {
         PropertyInfo prop = source.GetType().GetProperty(propertyName);
-        DescriptionAttribute descattr = (prop.GetCustomAttributes(typeof(System.ComponentModel.DescriptionAttribute), false)[0]) as DescriptionAttribute;
+        // Null where the property has no Description: under Mono, Control.Visible has none.
+        DescriptionAttribute descattr = System.Attribute.GetCustomAttribute(prop, typeof(System.ComponentModel.DescriptionAttribute), false) as DescriptionAttribute;
         if (descattr == null) return null;
         return descattr.Description;
     }

@@ -154,9 +154,9 @@ namespace EVRITRO.VistaP2P.Win.Network
         private static string GetDescription(object source, string propertyName)
         {
             PropertyInfo prop = source.GetType().GetProperty(propertyName);
-            // Every property passed here must also carry a Description attribute. Without one,
-            // indexing [0] throws.
-            DescriptionAttribute descattr = (prop.GetCustomAttributes(typeof(System.ComponentModel.DescriptionAttribute), false)[0]) as DescriptionAttribute;
+            // Null where the property has no Description: under Mono, Control.Visible carries a
+            // Category but no Description attribute.
+            DescriptionAttribute descattr = System.Attribute.GetCustomAttribute(prop, typeof(System.ComponentModel.DescriptionAttribute), false) as DescriptionAttribute;
             if (descattr == null) return null;
             return descattr.Description;
         }

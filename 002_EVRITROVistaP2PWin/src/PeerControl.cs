@@ -1,0 +1,62 @@
+using System;
+using System.ComponentModel;
+using System.Drawing;
+using System.IO;
+using System.Windows.Forms;
+using EVRITRO.VistaP2P.Common;
+
+namespace EVRITRO.VistaP2P.Win
+{
+    /// <summary>
+    /// What the peer-to-peer controls share: white text on the dark colours the forms give them,
+    /// and ShadowVisible, the visibility that the smart tags show and set.
+    /// </summary>
+    public class PeerControl : UserControl
+    {
+        private bool shadowVisible = true;
+
+        public PeerControl()
+        {
+            ForeColor = Color.White;
+        }
+
+        [Category("Appearance"), Description("Shows or hides the control.")]
+        public bool ShadowVisible
+        {
+            get { return shadowVisible; }
+            set
+            {
+                shadowVisible = value;
+                Visible = value;
+            }
+        }
+
+        /// <summary>
+        /// The file a user picks in an open-file dialog with the given filter, or null.
+        /// </summary>
+        protected static string PickFile(string title, string filter)
+        {
+            OpenFileDialog dialog = new OpenFileDialog();
+            dialog.Title = title;
+            dialog.Filter = filter;
+            return dialog.ShowDialog() == DialogResult.OK ? dialog.FileName : null;
+        }
+
+        /// <summary>
+        /// Hands the file's content and name to the sending event's handlers, then closes it.
+        /// </summary>
+        protected void Send(EventHandler<FileChangedEventArgs> sending, string path)
+        {
+            using (Stream content = System.IO.File.OpenRead(path))
+            {
+                Packet packet = new Packet();
+                packet.stream = content;
+                packet.fileName = Path.GetFileName(path);
+                if (sending != null)
+                {
+                    sending(this, new FileChangedEventArgs(packet));
+                }
+            }
+        }
+    }
+}
