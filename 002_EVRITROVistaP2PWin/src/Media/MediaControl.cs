@@ -19,6 +19,7 @@ namespace EVRITRO.VistaP2P.Win.Media
 
         public MediaControl()
         {
+            BackColor = System.Drawing.Color.Black;
             SendButton = new Button { Dock = DockStyle.Bottom, Text = "Send Media", Enabled = false };
             LineThree = new Label { Dock = DockStyle.Top };
             LineTwo = new Label { Dock = DockStyle.Top };
