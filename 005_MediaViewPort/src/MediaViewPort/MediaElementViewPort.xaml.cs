@@ -5,7 +5,7 @@ using System.Windows.Media.Animation;
 using System.Windows.Media.Media3D;
 using System.Windows.Threading;
 
-namespace MediaViewPort
+namespace EVRITRO.VistaP2P.WPF
 {
     public partial class MediaElementViewPort : UserControl
     {
