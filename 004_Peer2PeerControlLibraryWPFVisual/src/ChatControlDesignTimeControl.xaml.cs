@@ -1,6 +1,5 @@
 using System.Windows;
 using System.Windows.Controls;
-using Microsoft.Windows.Design.Interaction;
 
 //---------------------------------------------
 // This user control will be used by our ChatDesignTime
