@@ -117,6 +117,11 @@ namespace Common.Tests
             System.IO.File.WriteAllBytes(untagged, new byte[500]);
             info.ReadMetaData(untagged);
             Assert.Equal(new[] { "untagged.wmv", "", "" }, new[] { info.Title, info.Artist, info.Album });
+
+            string tiny = Path.Combine(Path.GetTempPath(), "tiny.mp3");
+            System.IO.File.WriteAllBytes(tiny, Encoding.ASCII.GetBytes("TAG"));
+            info.ReadMetaData(tiny);
+            Assert.Equal("tiny.mp3", info.Title);
         }
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 
 namespace EVRITRO.VistaP2P.Common
 {
@@ -27,6 +28,23 @@ namespace EVRITRO.VistaP2P.Common
         }
 
         public Packet Packet { get; private set; }
+
+        /// <summary>
+        /// Hands the file's content and name to the sending event's handlers, then closes it.
+        /// </summary>
+        public static void RaiseForFile(EventHandler<FileChangedEventArgs> sending, object sender, string path)
+        {
+            using (Stream content = System.IO.File.OpenRead(path))
+            {
+                Packet packet = new Packet();
+                packet.stream = content;
+                packet.fileName = Path.GetFileName(path);
+                if (sending != null)
+                {
+                    sending(sender, new FileChangedEventArgs(packet));
+                }
+            }
+        }
     }
 
     public class PictureChangedEventArgs : FileChangedEventArgs

@@ -1,15 +1,12 @@
-using System;
 using System.ComponentModel;
 using System.Drawing;
-using System.IO;
 using System.Windows.Forms;
-using EVRITRO.VistaP2P.Common;
 
 namespace EVRITRO.VistaP2P.Win
 {
     /// <summary>
     /// What the peer-to-peer controls share: white text on the dark colours the forms give them,
-    /// and ShadowVisible, the visibility that the smart tags show and set.
+    /// ShadowVisible, the visibility that the smart tags show and set, and picking a file to send.
     /// </summary>
     public class PeerControl : UserControl
     {
@@ -40,23 +37,6 @@ namespace EVRITRO.VistaP2P.Win
             dialog.Title = title;
             dialog.Filter = filter;
             return dialog.ShowDialog() == DialogResult.OK ? dialog.FileName : null;
-        }
-
-        /// <summary>
-        /// Hands the file's content and name to the sending event's handlers, then closes it.
-        /// </summary>
-        protected void Send(EventHandler<FileChangedEventArgs> sending, string path)
-        {
-            using (Stream content = System.IO.File.OpenRead(path))
-            {
-                Packet packet = new Packet();
-                packet.stream = content;
-                packet.fileName = Path.GetFileName(path);
-                if (sending != null)
-                {
-                    sending(this, new FileChangedEventArgs(packet));
-                }
-            }
         }
     }
 }

@@ -29,7 +29,7 @@ namespace EVRITRO.VistaP2P.Win.File
 
         public void SendFile(string fullPathAndFileName)
         {
-            Send(SendingFile, fullPathAndFileName);
+            FileChangedEventArgs.RaiseForFile(SendingFile, this, fullPathAndFileName);
         }
 
         /// <summary>

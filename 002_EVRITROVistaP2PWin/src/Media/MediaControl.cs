@@ -58,7 +58,7 @@ namespace EVRITRO.VistaP2P.Win.Media
 
         public void SendMedia(string fullPathAndFileName)
         {
-            Send(SendingMedia, fullPathAndFileName);
+            FileChangedEventArgs.RaiseForFile(SendingMedia, this, fullPathAndFileName);
         }
 
         /// <summary>

@@ -29,7 +29,7 @@ namespace EVRITRO.VistaP2P.Win.Picture
 
         public void SendPicture(string fullPathAndFileName)
         {
-            Send(SendingPicture, fullPathAndFileName);
+            FileChangedEventArgs.RaiseForFile(SendingPicture, this, fullPathAndFileName);
         }
 
         /// <summary>

@@ -116,16 +116,7 @@ namespace EVRITRO.VistaP2P.WPF.Media
         public void SendMedia(string fullPathAndFileName)
         {
             ShowLines(fullPathAndFileName);
-            using (Stream content = System.IO.File.OpenRead(fullPathAndFileName))
-            {
-                Packet newPacket = new Packet();
-                newPacket.stream = content;
-                newPacket.fileName = Path.GetFileName(fullPathAndFileName);
-                if (SendingMedia != null)
-                {
-                    SendingMedia(this, new FileChangedEventArgs(newPacket));
-                }
-            }
+            FileChangedEventArgs.RaiseForFile(SendingMedia, this, fullPathAndFileName);
         }
 
         private void ShowLines(string path)

@@ -86,16 +86,7 @@ namespace EVRITRO.VistaP2P.WPF.Picture
 
         public void SendPicture(string fullPathAndFileName)
         {
-            using (System.IO.Stream content = System.IO.File.OpenRead(fullPathAndFileName))
-            {
-                Packet newPacket = new Packet();
-                newPacket.stream = content;
-                newPacket.fileName = System.IO.Path.GetFileName(fullPathAndFileName);
-                if (SendingPicture != null)
-                {
-                    SendingPicture(this, new FileChangedEventArgs(newPacket));
-                }
-            }
+            FileChangedEventArgs.RaiseForFile(SendingPicture, this, fullPathAndFileName);
         }
 
         /// <summary>
