@@ -18,6 +18,7 @@ namespace EVRITRO.VistaP2P.Common
         private readonly string meshAddress;
         private TcpClient client;
         private BinaryWriter writer;
+        private string userName;
 
         public PeerNode() : this(ConfigurationManager.AppSettings["PeerMesh"])
         {
@@ -27,8 +28,6 @@ namespace EVRITRO.VistaP2P.Common
         {
             this.meshAddress = meshAddress;
         }
-
-        public string UserName { get; private set; }
 
         public event EventHandler<StatusChangedEventArgs> StatusChanged;
         public event EventHandler<ChatChangedEventArgs> ChatReceived;
@@ -42,7 +41,7 @@ namespace EVRITRO.VistaP2P.Common
             string[] hostAndPort = meshAddress.Split(':');
             client = new TcpClient(hostAndPort[0], int.Parse(hostAndPort[1]));
             writer = new BinaryWriter(client.GetStream());
-            UserName = userName;
+            this.userName = userName;
             Send(PeerFrame.Join, networkName, Encoding.UTF8.GetBytes(password));
             BinaryReader reader = new BinaryReader(client.GetStream());
             Thread receiver = new Thread(delegate() { Receive(reader); });
@@ -97,7 +96,7 @@ namespace EVRITRO.VistaP2P.Common
         {
             PeerFrame frame = new PeerFrame();
             frame.Kind = kind;
-            frame.From = UserName;
+            frame.From = userName;
             frame.Name = name;
             frame.Data = data;
             frame.Write(writer);
