@@ -225,7 +225,6 @@ Partial Public Class Window1
             End If
             For i As Integer = 0 To m3DObject.Count - 1
                 If Object.Equals(m3DObject.Item(i), hit) Then
-                    hit = Nothing
                     hitButton = m2DControl(i)
                     hitButton.RaiseEvent(e)
                 End If

@@ -15,7 +15,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         public static readonly RoutedEvent ClosePopupEvent =
             EventManager.RegisterRoutedEvent("CloseFilePopupEvent", RoutingStrategy.Direct,
                                              typeof (RoutedEventHandler),
-                                             typeof (ChatControlDesignTimeControl));
+                                             typeof (FileControlDesignTimeControl));
 
         public FileControlDesignTimeControl()
         {

@@ -12,7 +12,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// Direct routing means only handlers attached to this control receive the event. Parent
         /// elements are not notified by bubbling or tunneling.
         /// </summary>
-        public static readonly RoutedEvent ClosePopupEvent = EventManager.RegisterRoutedEvent("ClosePicturePopupEvent", RoutingStrategy.Direct, typeof(RoutedEventHandler), typeof(ChatControlDesignTimeControl));
+        public static readonly RoutedEvent ClosePopupEvent = EventManager.RegisterRoutedEvent("ClosePicturePopupEvent", RoutingStrategy.Direct, typeof(RoutedEventHandler), typeof(PictureControlDesignTimeControl));
         /// <summary>
         /// The constructor
         /// </summary>

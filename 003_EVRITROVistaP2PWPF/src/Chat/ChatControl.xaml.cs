@@ -147,7 +147,7 @@ namespace EVRITRO.VistaP2P.WPF.Chat
             }
 
             SendButton.IsEnabled = false;
-            MessageLog.IsEnabled = false;
+            SendText.IsEnabled = false;
 
 
         }

@@ -123,6 +123,10 @@ namespace EVRITRO.VistaP2P.WPF.File
             {
                 BackgroundWorker fileSendWorker = new BackgroundWorker();
                 fileSendWorker.DoWork += new DoWorkEventHandler(_SendFileBGWorker);
+                fileSendWorker.RunWorkerCompleted += delegate(object s, RunWorkerCompletedEventArgs done)
+                {
+                    if (done.Error != null) UpdateStatusLog(String.Format("File not sent: {0}\r\n", done.Error.Message));
+                };
                 fileSendWorker.RunWorkerAsync(fullPathAndFileName);
             }
             else
@@ -182,13 +186,13 @@ namespace EVRITRO.VistaP2P.WPF.File
         }
         /// <summary>
         /// Runs on the worker thread. The open stream is handed to SendingFile subscribers and is
-        /// not closed here, so they own it.
+        /// closed once they return.
         /// </summary>
         private void _SendFileBGWorker(object sender, DoWorkEventArgs e)
         {
             UpdateStatusLog(String.Format("Sending a File: {0}\r\n", (string)e.Argument));
 
-            System.IO.Stream fileStream = System.IO.File.OpenRead((string)e.Argument);
+            using (System.IO.Stream fileStream = System.IO.File.OpenRead((string)e.Argument))
             if (fileStream != null)
             {
                 Packet newPacket = new Packet();
@@ -226,8 +230,8 @@ namespace EVRITRO.VistaP2P.WPF.File
                 {
                     //default UI - just prompt to save the file
                     System.IO.Stream fileOutputStream = null;
-                    // Any failure while prompting or saving is swallowed. The output file is still
-                    // closed in finally, while the incoming packet stream is left open.
+                    // Any failure while prompting or saving is shown in the status log. The output
+                    // file is still closed in finally, while the incoming packet stream is left open.
                     try
                     {
 
@@ -256,8 +260,9 @@ namespace EVRITRO.VistaP2P.WPF.File
                         }
                     }
 
-                    catch (Exception)
+                    catch (Exception ex)
                     {
+                        UpdateStatusLog(String.Format("File not saved: {0}\r\n", ex.Message));
                     }
                     finally
                     {
