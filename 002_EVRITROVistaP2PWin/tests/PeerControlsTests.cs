@@ -121,5 +121,32 @@ namespace EVRITRO.VistaP2P.Win.Tests
             ann.Dispose();
             bob.Dispose();
         }
+
+        /// <summary>
+        /// The user accepts a file and picks a place it cannot be written to: that is shown, not thrown.
+        /// </summary>
+        [Fact]
+        public void AFileThatCannotBeSavedIsReported()
+        {
+            Side bob = new Side("bob", "savenet");
+            Packet packet = new Packet { stream = new MemoryStream(new byte[10]), fileName = "note.txt", senderNodeName = "ann" };
+            string shown = null;
+            System.Windows.Forms.Timer answer = new System.Windows.Forms.Timer { Interval = 200 };
+            answer.Tick += delegate
+            {
+                foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
+                {
+                    Control[] controls = dialog.Controls.Cast<Control>().ToArray();
+                    foreach (ComboBox name in controls.OfType<ComboBox>().Where(c => c.Text == "note.txt")) name.Text = "/proc/note.txt";
+                    if (dialog.Text == "The file was not saved") shown = dialog.Text;
+                    controls.OfType<Button>().First(b => b.Text == "OK" || b.Text == "Save").PerformClick();
+                }
+            };
+            answer.Start();
+            bob.File.SetFileReceived(new FileChangedEventArgs(packet));
+            answer.Dispose();
+            Assert.Equal("The file was not saved", shown);
+            bob.Dispose();
+        }
     }
 }

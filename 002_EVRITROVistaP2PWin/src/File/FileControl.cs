@@ -54,9 +54,16 @@ namespace EVRITRO.VistaP2P.Win.File
                 dialog.Title = e.Packet.senderNodeName + " sent you a file.";
                 if (dialog.ShowDialog() == DialogResult.OK)
                 {
-                    using (Stream output = new FileStream(dialog.FileName, FileMode.Create, FileAccess.Write))
+                    try
                     {
-                        StreamingHelper.CopyStream(e.Packet.stream, output);
+                        using (Stream output = new FileStream(dialog.FileName, FileMode.Create, FileAccess.Write))
+                        {
+                            StreamingHelper.CopyStream(e.Packet.stream, output);
+                        }
+                    }
+                    catch (Exception ex)
+                    {
+                        MessageBox.Show(ex.Message, "The file was not saved");
                     }
                 }
             }
