@@ -25,10 +25,10 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         }
 
         // This method raises the ClosePopup event
-        protected void RaiseSelectionChangedEvent()
+        protected void RaiseClosePopupEvent()
         {
-            RoutedEventArgs mClosePopupEvent = new RoutedEventArgs(ClosePopupEvent);
-            RaiseEvent(mClosePopupEvent);
+            RoutedEventArgs newEventArgs = new RoutedEventArgs(ClosePopupEvent);
+            RaiseEvent(newEventArgs);
             
         }
         /// <summary>
@@ -44,7 +44,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// </summary>
         private void ItemsControl_Click(object sender, RoutedEventArgs e)
         {
-            RaiseSelectionChangedEvent();
+            RaiseClosePopupEvent();
         }
         /// <summary>
         /// Exposed so the host can fill the list and read the chosen item.
@@ -69,7 +69,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             // ignored.
             if (e.AddedItems.Count == 1)
             {
-                RaiseSelectionChangedEvent();
+                RaiseClosePopupEvent();
             }
         }
     }

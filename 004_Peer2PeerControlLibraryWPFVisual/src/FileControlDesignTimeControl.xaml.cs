@@ -28,7 +28,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             remove { RemoveHandler(ClosePopupEvent, value); }
         }
 
-        protected void RaiseSelectionChangedEvent()
+        protected void RaiseClosePopupEvent()
         {
             var newEventArgs = new RoutedEventArgs(ClosePopupEvent);
             RaiseEvent(newEventArgs);
@@ -40,7 +40,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// </summary>
         private void ItemsControl_Click(object sender, RoutedEventArgs e)
         {
-            RaiseSelectionChangedEvent();
+            RaiseClosePopupEvent();
         }
 
         public ComboBox StatusLogCombobox
@@ -61,7 +61,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             //Only view control but no input data allowed.
             if (e.AddedItems.Count == 1)
             {
-                RaiseSelectionChangedEvent();
+                RaiseClosePopupEvent();
             }
         }
     }

@@ -25,10 +25,10 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         }
 
         // This method raises the ClosePopup event
-        protected void RaiseSelectionChangedEvent()
+        protected void RaiseClosePopupEvent()
         {
-            RoutedEventArgs mClosePopupEvent = new RoutedEventArgs(ClosePopupEvent);
-            RaiseEvent(mClosePopupEvent);
+            RoutedEventArgs newEventArgs = new RoutedEventArgs(ClosePopupEvent);
+            RaiseEvent(newEventArgs);
             
         }
         /// <summary>
@@ -45,7 +45,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// </summary>
         private void ItemsControl_Click(object sender, RoutedEventArgs e)
         {
-            RaiseSelectionChangedEvent();
+            RaiseClosePopupEvent();
         }
         public ComboBox MediaElementCombobox
         {
@@ -80,7 +80,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             // selection adds none and leaves the popup open.
             if (e.AddedItems.Count == 1)
             {
-                RaiseSelectionChangedEvent();
+                RaiseClosePopupEvent();
             }
         }
 

@@ -28,7 +28,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             remove { RemoveHandler(ClosePopupEvent, value); }
         }
 
-        protected void RaiseSelectionChangedEvent()
+        protected void RaiseClosePopupEvent()
         {
             var newEventArgs = new RoutedEventArgs(ClosePopupEvent);
             RaiseEvent(newEventArgs);
@@ -39,7 +39,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// </summary>
         private void ItemsControl_Click(object sender, RoutedEventArgs e)
         {
-            RaiseSelectionChangedEvent();
+            RaiseClosePopupEvent();
         }
 
         /// <summary>
@@ -106,7 +106,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             //Only view control but no input data allowed.
             if (e.AddedItems.Count == 1)
             {
-                RaiseSelectionChangedEvent();
+                RaiseClosePopupEvent();
             }
         }
     }

@@ -36,10 +36,8 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         /// <summary>
         /// Raising the close popup event
         /// </summary>
-        protected void RaiseSelectionChangedEvent()
+        protected void RaiseClosePopupEvent()
         {
-            // The arguments carry ClosePopupEvent, so this raises ClosePopup despite the method's
-            // name.
             RoutedEventArgs newEventArgs = new RoutedEventArgs(PictureControlDesignTimeControl.ClosePopupEvent);
             RaiseEvent(newEventArgs);
         }
@@ -54,7 +52,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
         {
             // This is attached through the Button style's EventSetter, so a click on any plain
             // Button inside this control closes the popup.
-            RaiseSelectionChangedEvent();
+            RaiseClosePopupEvent();
         }
 
 
@@ -116,7 +114,7 @@ namespace Peer2PeerControlLibraryWPF.VisualStudio.Design
             // Clearing a selection adds no item, so it does not close the popup.
             if (e.AddedItems.Count == 1)
             {
-                RaiseSelectionChangedEvent();
+                RaiseClosePopupEvent();
             }
         }
     }
