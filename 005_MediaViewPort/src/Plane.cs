@@ -49,22 +49,20 @@ public class Plane
             if (planeChanged)
             {
                 mesh = new MeshGeometry3D();
-                // Names are swapped: x1/y1 span Y, x2/y2 span X, x3/y3 span Z; each y is simply
-                // the lowerRight coordinate.
-                double x1 = upperLeft.Y;
-                double y1 = x1 + lowerRight.Y - upperLeft.Y;
-                double x2 = upperLeft.X;
-                double y2 = x2 + lowerRight.X - upperLeft.X;
-                double x3 = upperLeft.Z;
-                double y3 = x3 + lowerRight.Z - upperLeft.Z;
+                double top = upperLeft.Y;
+                double bottom = top + lowerRight.Y - upperLeft.Y;
+                double left = upperLeft.X;
+                double right = left + lowerRight.X - upperLeft.X;
+                double leftZ = upperLeft.Z;
+                double rightZ = leftZ + lowerRight.Z - upperLeft.Z;
 
                 // add four corners
-                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(x2, x1, x3));
+                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(left, top, leftZ));
                 // Corner order is (left,top),(right,top),(left,bottom),(right,bottom), matched by
                 // index below.
-                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(y2, x1, y3));
-                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(x2, y1, x3));
-                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(y2, y1, y3));
+                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(right, top, rightZ));
+                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(left, bottom, leftZ));
+                mesh.Positions.Add(new System.Windows.Media.Media3D.Point3D(right, bottom, rightZ));
 
                 // add normals to have light on it
                 System.Windows.Media.Media3D.Vector3D normal = System.Windows.Media.Media3D.Vector3D.CrossProduct(lowerRight - upperLeft, new System.Windows.Media.Media3D.Vector3D(0, 1, 0));
