@@ -78,30 +78,29 @@ Partial Public Class Window1
 
     ''' <summary>
     ''' Places a 2D visual on a plane in buttonViewport. Hit tests map a clicked plane back to its
-    ''' visual by index, so l must be a Button.
+    ''' visual by index, so the visual must be a Button.
     ''' </summary>
-    Public Sub Add(ByVal l As Visual, ByVal width As Double, ByVal height As Double, ByVal pos As Point3D, ByVal trans As Transform3D)
+    Public Sub Add(ByVal visual As Visual, ByVal width As Double, ByVal height As Double, ByVal pos As Point3D, ByVal trans As Transform3D)
         ' The visual is appended here and its model at the end, keeping both lists in step.
-        m2DControl.Add(l)
+        m2DControl.Add(visual)
 
-        Dim p As New Plane
-        Dim model As New ModelVisual3D
+        Dim plane As New Plane
         Dim scale As Double = 1 / 10
         ' Dividing the size by 10 gives 3D units. A 100 x 40 button becomes a 10 x 4 plane centred
         ' on pos, e.g. X from pos.X - 5 to pos.X + 5.
-        p.UpperLeft = New Point3D(pos.X + scale * -width / 2, pos.Y + scale * -height / 2, pos.Z)
-        p.LowerRight = New Point3D(pos.X + scale * width / 2, pos.Y + scale * height / 2, pos.Z)
+        plane.UpperLeft = New Point3D(pos.X + scale * -width / 2, pos.Y + scale * -height / 2, pos.Z)
+        plane.LowerRight = New Point3D(pos.X + scale * width / 2, pos.Y + scale * height / 2, pos.Z)
 
         Dim visualForPlane As New ModelVisual3D()
 
         Dim model3DGroup As New Model3DGroup()
         ' create the geometry model.
-        Dim geoModel As New GeometryModel3D(p.Mesh, New DiffuseMaterial(New SolidColorBrush(Colors.Green)))
+        Dim geoModel As New GeometryModel3D(plane.Mesh, New DiffuseMaterial(New SolidColorBrush(Colors.Green)))
 
         geoModel.Transform = trans
 
         'Add visual data
-        Dim rootMaterial As New DiffuseMaterial(New VisualBrush(l))
+        Dim rootMaterial As New DiffuseMaterial(New VisualBrush(visual))
         ' The VisualBrush replaces the green material, so the plane shows the live button.
         geoModel.Material = rootMaterial
 
@@ -124,11 +123,7 @@ Partial Public Class Window1
         ' HitTestResultCallback (Me.HTResult) function is specified to
         ' report the result. Also the output of the function is defined to
         ' return a HitTestResultBehavior.
-        Dim myPoint As New Point3D(pt.X, pt.Y, 0)
-        Dim myVector As New Vector3D(pt.X, pt.Y, 10)
-
         Dim pointparams As New PointHitTestParameters(pt)
-        Dim rayparams As New RayHitTestParameters(myPoint, myVector)
 
         ' Clear hit first. HTResult only sets it when the result is a RayHitTestResult, so a miss
         ' leaves Nothing.
@@ -156,16 +151,12 @@ Partial Public Class Window1
 
         ' Is the object hit by the ray a 3D object?
         If rayResult IsNot Nothing Then
-            Dim myDiffuseMaterial As New System.Windows.Media.Media3D.DiffuseMaterial(New SolidColorBrush(Colors.Red))
-
             ' Determine if one of the GeometryModel3D objects created in Add
             ' is the hit model of the RayHitTestResult (i.e. the model
             ' intersected by the hit test.)
-            Dim found As New Boolean()
-            ' Set the 'found' to false.
-            found = False
+            Dim found As Boolean = False
             For i As Integer = 0 To m3DObject.Count - 1
-                If Object.Equals(CType(m3DObject.Item(i), GeometryModel3D), rayResult.ModelHit) Then
+                If Object.Equals(m3DObject.Item(i), rayResult.ModelHit) Then
                     hit = CType(rayResult.ModelHit, GeometryModel3D)
                     found = True
                 End If
@@ -207,11 +198,7 @@ Partial Public Class Window1
         ' HitTestResultCallback (Me.HTResult) function is specified to
         ' report the result. Also the output of the function is defined to
         ' return a HitTestResultBehavior.
-        Dim myPoint As New Point3D(pt.X, pt.Y, 0)
-        Dim myVector As New Vector3D(pt.X, pt.Y, 10)
-
         Dim pointparams As New PointHitTestParameters(pt)
-        Dim rayparams As New RayHitTestParameters(myPoint, myVector)
 
         hit = Nothing
         VisualTreeHelper.HitTest(buttonViewport, Nothing, New HitTestResultCallback(AddressOf HTResult), pointparams)
