@@ -61,14 +61,14 @@ namespace EVRITRO.VistaP2P.WPF
         delegate void SetTextboxTextHandler(TextBox t, string content);
 
 
-        internal static void SetLabelText(Label l, string p)
+        internal static void SetLabelText(Label l, string text)
         {
             if(l != null)
             {
                 if (l.CheckAccess())
-                    l.Content = p;
+                    l.Content = text;
                 else
-                    l.Dispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Normal, new SetLabelTextHandler(SetLabelText), l, new object[] { p });
+                    l.Dispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Normal, new SetLabelTextHandler(SetLabelText), l, new object[] { text });
             }
         }
         delegate void SetLabelTextHandler(Label l, string content);

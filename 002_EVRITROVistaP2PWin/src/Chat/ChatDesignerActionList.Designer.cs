@@ -132,9 +132,9 @@ public class ChatDesignerActionList :
     /// </summary>
     private void SetProperty(string propertyName, object value)
     {
-        PropertyDescriptor property1 =
+        PropertyDescriptor property =
             TypeDescriptor.GetProperties(ChatControl)[propertyName];
-        property1.SetValue(ChatControl, value);
+        property.SetValue(ChatControl, value);
     }
 
     private static string GetCategory(object source, string propertyName)

@@ -138,9 +138,9 @@ namespace EVRITRO.VistaP2P.Win.Network
             // Writes go through the PropertyDescriptor rather than the property itself, so the
             // designer is notified of the change and it can be undone. The name must match a
             // public property of NetworkManager, or the lookup returns null and SetValue throws.
-            PropertyDescriptor property1 =
+            PropertyDescriptor property =
                 TypeDescriptor.GetProperties(NetworkControl)[propertyName];
-            property1.SetValue(NetworkControl, value);
+            property.SetValue(NetworkControl, value);
         }
         private static string GetCategory(object source, string propertyName)
         {

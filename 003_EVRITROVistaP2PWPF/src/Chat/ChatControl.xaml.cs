@@ -48,12 +48,12 @@ namespace EVRITRO.VistaP2P.WPF.Chat
             if (e.OldValue != null)
             {
                 TextBox tb = (TextBox) e.OldValue;
-                tb.TextChanged -= new TextChangedEventHandler(ctrl._tbNewMessage_TextChanged);
+                tb.TextChanged -= new TextChangedEventHandler(ctrl._SendText_TextChanged);
             }
             // The new value is subscribed without a null check, so SendText must never be set to
             // null.
-            TextBox i = (TextBox)e.NewValue;
-            i.TextChanged += new TextChangedEventHandler(ctrl._tbNewMessage_TextChanged);
+            TextBox newTextBox = (TextBox)e.NewValue;
+            newTextBox.TextChanged += new TextChangedEventHandler(ctrl._SendText_TextChanged);
         }
 
         public static DependencyProperty MessageLogProperty = DependencyProperty.Register(
@@ -115,8 +115,8 @@ namespace EVRITRO.VistaP2P.WPF.Chat
                 b.Click -= new RoutedEventHandler(ctrl._SendText_Click);
             }
             // Same rule as SendText: SendButton must not be set to null.
-            Button i = (Button)e.NewValue;
-            i.Click += new RoutedEventHandler(ctrl._SendText_Click);
+            Button newButton = (Button)e.NewValue;
+            newButton.Click += new RoutedEventHandler(ctrl._SendText_Click);
 
         }
         public ChatControl()
@@ -157,7 +157,7 @@ namespace EVRITRO.VistaP2P.WPF.Chat
         /// Typing "hi" then Enter sends "hi\r\n\n". The Clear that follows raises TextChanged with
         /// empty text, which does not loop.
         /// </summary>
-        private void _tbNewMessage_TextChanged(object sender, RoutedEventArgs e)
+        private void _SendText_TextChanged(object sender, RoutedEventArgs e)
         {
             TextBox t = (TextBox)sender;
             if (t.Text.Contains(Environment.NewLine))

@@ -53,13 +53,13 @@ namespace EVRITRO.VistaP2P.WPF.File
             FileControl ctrl = (FileControl)d;
             if (e.OldValue != null)
             {
-                Button button = (Button)e.OldValue;
-                button.Click -= new RoutedEventHandler(ctrl._SendFileButton_Click);
+                Button oldButton = (Button)e.OldValue;
+                oldButton.Click -= new RoutedEventHandler(ctrl._SendFileButton_Click);
             }
             // The new value is cast and subscribed without a null check, so this property must
             // never be set to null.
-            Button button1 = (Button)e.NewValue;
-            button1.Click += new RoutedEventHandler(ctrl._SendFileButton_Click);
+            Button newButton = (Button)e.NewValue;
+            newButton.Click += new RoutedEventHandler(ctrl._SendFileButton_Click);
         }
 
         public static DependencyProperty StatusLogProperty = DependencyProperty.Register(
