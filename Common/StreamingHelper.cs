@@ -16,5 +16,20 @@ namespace EVRITRO.VistaP2P.Common
                 output.Write(buffer, 0, read);
             }
         }
+
+        /// <summary>
+        /// Saves the packet's content under its own file name in a new temporary folder and
+        /// returns the file's path.
+        /// </summary>
+        public static string SaveInNewTempFolder(Packet packet)
+        {
+            string folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName;
+            string path = Path.Combine(folder, packet.fileName);
+            using (Stream output = File.Create(path))
+            {
+                CopyStream(packet.stream, output);
+            }
+            return path;
+        }
     }
 }

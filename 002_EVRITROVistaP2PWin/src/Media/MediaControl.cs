@@ -1,6 +1,5 @@
 using System;
 using System.ComponentModel;
-using System.IO;
 using System.Windows.Forms;
 using AxWMPLib;
 using EVRITRO.VistaP2P.Common;
@@ -72,12 +71,7 @@ namespace EVRITRO.VistaP2P.Win.Media
                 Invoke(new Action<FileChangedEventArgs>(SetMediaReceived), e);
                 return;
             }
-            string folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName;
-            string path = Path.Combine(folder, e.Packet.fileName);
-            using (Stream output = System.IO.File.Create(path))
-            {
-                StreamingHelper.CopyStream(e.Packet.stream, output);
-            }
+            string path = StreamingHelper.SaveInNewTempFolder(e.Packet);
             MetadataFileInfo metaData = new MetadataFileInfo();
             metaData.ReadMetaData(path);
             LineOne.Text = metaData.Title;

@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using System.Windows;
 using System.Windows.Controls;
 using EVRITRO.VistaP2P.Common;
@@ -139,12 +138,7 @@ namespace EVRITRO.VistaP2P.WPF.Media
                 Dispatcher.Invoke(new Action<FileChangedEventArgs>(SetMediaReceived), e);
                 return;
             }
-            string folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName;
-            string path = Path.Combine(folder, e.Packet.fileName);
-            using (Stream output = System.IO.File.Create(path))
-            {
-                StreamingHelper.CopyStream(e.Packet.stream, output);
-            }
+            string path = StreamingHelper.SaveInNewTempFolder(e.Packet);
             ShowLines(path);
             MediaElement.LoadedBehavior = MediaState.Manual;
             MediaElement.Source = new Uri(path);
